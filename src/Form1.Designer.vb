@@ -13,7 +13,7 @@ Partial Public Class Form1
     Friend WithEvents Timer1 As System.Windows.Forms.Timer
     Friend WithEvents Timer2 As System.Windows.Forms.Timer
     Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
-    Friend WithEvents MenuItem2 As System.Windows.Forms.MenuItem
+    Friend WithEvents menuAbout As System.Windows.Forms.MenuItem
     Friend WithEvents menuNew As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem3 As System.Windows.Forms.MenuItem
     Friend WithEvents picPaused As System.Windows.Forms.PictureBox
@@ -22,7 +22,7 @@ Partial Public Class Form1
     Friend WithEvents picOver As System.Windows.Forms.PictureBox
     Friend WithEvents picFinish As System.Windows.Forms.PictureBox
     Friend WithEvents picHighScore As System.Windows.Forms.PictureBox
-    Friend WithEvents MenuItem4 As System.Windows.Forms.MenuItem
+    Friend WithEvents menuHighScores As System.Windows.Forms.MenuItem
     Friend WithEvents picHS As System.Windows.Forms.PictureBox
     Friend WithEvents txtHS As System.Windows.Forms.TextBox
     Friend WithEvents MainMenu2 As System.Windows.Forms.MainMenu
@@ -36,9 +36,9 @@ Partial Public Class Form1
         Me.menuStart = New System.Windows.Forms.MenuItem
         Me.MenuItem1 = New System.Windows.Forms.MenuItem
         Me.menuNew = New System.Windows.Forms.MenuItem
-        Me.MenuItem4 = New System.Windows.Forms.MenuItem
+        Me.menuHighScores = New System.Windows.Forms.MenuItem
         Me.MenuItem3 = New System.Windows.Forms.MenuItem
-        Me.MenuItem2 = New System.Windows.Forms.MenuItem
+        Me.menuAbout = New System.Windows.Forms.MenuItem
         Me.menuQuit = New System.Windows.Forms.MenuItem
         Me.Timer1 = New System.Windows.Forms.Timer
         Me.Timer2 = New System.Windows.Forms.Timer
@@ -67,9 +67,9 @@ Partial Public Class Form1
         'MenuItem1
         '
         Me.MenuItem1.MenuItems.Add(Me.menuNew)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem4)
+        Me.MenuItem1.MenuItems.Add(Me.menuHighScores)
         Me.MenuItem1.MenuItems.Add(Me.MenuItem3)
-        Me.MenuItem1.MenuItems.Add(Me.MenuItem2)
+        Me.MenuItem1.MenuItems.Add(Me.menuAbout)
         Me.MenuItem1.MenuItems.Add(Me.menuQuit)
         Me.MenuItem1.Text = "Menu"
         '
@@ -77,17 +77,17 @@ Partial Public Class Form1
         '
         Me.menuNew.Text = "New Game"
         '
-        'MenuItem4
+        'menuHighScores
         '
-        Me.MenuItem4.Text = "High Scores"
+        Me.menuHighScores.Text = "High Scores"
         '
         'MenuItem3
         '
         Me.MenuItem3.Text = "-"
         '
-        'MenuItem2
+        'menuAbout
         '
-        Me.MenuItem2.Text = "About"
+        Me.menuAbout.Text = "About"
         '
         'menuQuit
         '

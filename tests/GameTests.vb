@@ -210,7 +210,7 @@ Public Class GameTests
         Using f As New GameForm
             Assert.Equal(Enumerable.Repeat(",0,0", 10), File.ReadAllLines(GameForm.HsPath))
             GameForm.WriteTable(5000, 4000, 3000, 2000, 1000, 900, 800, 700, 600, 500)
-            f.MenuItem4.PerformClick()
+            f.menuHighScores.PerformClick()
             Assert.True(f.picHighScore.Visible)
             Assert.Same(f.MainMenu3, f.Menu)
             Dim table As HScore() = f.Field("HSarray")
